@@ -8,12 +8,12 @@ Public Class Form1
     Dim droga1 As String
     Dim numerek As String
 
-    Dim plik = CreateObject("Excel.Application")
+    Dim aplikacja = CreateObject("Excel.Application")
     Dim skoroszyt, arkusz
 
     Private Sub SaveFileDialog1_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
 
-        skoroszyt = plik.Workbooks.add
+        skoroszyt = aplikacja.Workbooks.add
 
         arkusz = skoroszyt.Worksheets(1)
 
